@@ -147,6 +147,8 @@ Public Class USBRadio
             A(22) = R2
             A(23) = 1
             WriteLPT(A, LPT, Delay, LptCE, LptData, LptCL)
+            ' Gives back the volume that StandbyRadio zeroed.
+            mMixer.Volume(Mixer) = MixerVolume
 
         Catch ex As Exception
             centrafuse.Plugins.CFTools.writeError(ex.Message, ex.StackTrace)
