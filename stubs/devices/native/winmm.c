@@ -24,7 +24,8 @@ typedef struct {
 } MIXERCONTROL;
 
 /* Speakers, then the line, microphone, synthesizer, CD, wave, telephone and undefined sources,
-   in the plug-in's VOL_CONTROL order. Line i has volume control 2i+1, ranging 0 to 10000(i+1), and mute control 2i+2, 0 to 1. */
+   in the plug-in's VOL_CONTROL order. Line i has volume control 2i+1, ranging 0 to 65535, and mute
+   control 2i+2, ranging 0 to 1. */
 static const int componentTypes[] = { 4, 0x1002, 0x1003, 0x1004, 0x1005, 0x1008, 0x1006, 0x1000 };
 #define LINES 8
 static int values[2 * LINES + 1];
@@ -85,7 +86,7 @@ int mixerGetLineControlsA(int handle, MIXERLINECONTROLS *controls, int flags)
     control->cbStruct = sizeof *control;
     control->dwControlID = 2 * line + 1 + mute;
     control->dwControlType = controls->dwControl;
-    control->lMaximum = mute ? 1 : 10000 * (line + 1);
+    control->lMaximum = mute ? 1 : 65535;
     return 0;
 }
 
