@@ -27,9 +27,6 @@ Public Class USBRadio
 
     Public Function InitializeRadio() As Boolean Implements centrafuse.Plugins.ICFRadio.InitializeRadio
         Dim Success As Boolean = False
-        ' The handler is added before the Try, so it is attached even when loading fails.
-        ' ShutdownRadio removes it.
-        AddHandler SystemEvents.PowerModeChanged, AddressOf PowerModeChanged
         Try
 
             Dim m As [Module] = System.Reflection.Assembly.GetExecutingAssembly().GetModules()(0)
@@ -91,6 +88,8 @@ Public Class USBRadio
 
             OnOffUsb(True)
 
+            ' The handler is added only once the radio has started. ShutdownRadio removes it.
+            AddHandler SystemEvents.PowerModeChanged, AddressOf PowerModeChanged
             Success = True
         Catch ex As Exception
             centrafuse.Plugins.CFTools.writeError(ex.Message, ex.StackTrace)
@@ -149,11 +148,11 @@ Public Class USBRadio
             WriteLPT(A, LPT, Delay, LptCE, LptData, LptCL)
             ' Gives back the volume that StandbyRadio zeroed.
             mMixer.Volume(Mixer) = MixerVolume
-
+            Return True
         Catch ex As Exception
             centrafuse.Plugins.CFTools.writeError(ex.Message, ex.StackTrace)
         End Try
-        Return True
+        Return False
     End Function
 
     Public Function SeekFreq(ByVal searchDirection As centrafuse.Plugins.RADIO_DIRECTION, ByVal currentFreq As Integer) As Integer Implements centrafuse.Plugins.ICFRadio.SeekFreq
@@ -178,12 +177,11 @@ Public Class USBRadio
 
     Public Sub ShutdownRadio() Implements centrafuse.Plugins.ICFRadio.ShutdownRadio
         Try
+            RemoveHandler SystemEvents.PowerModeChanged, AddressOf PowerModeChanged
             RadioOff()
             mMixer.CloseMixer()
 
             OnOffUsb(False)
-
-            RemoveHandler SystemEvents.PowerModeChanged, AddressOf PowerModeChanged
         Catch ex As Exception
             centrafuse.Plugins.CFTools.writeError(ex.Message, ex.StackTrace)
         End Try
@@ -273,11 +271,11 @@ Public Class USBRadio
             A(22) = R2
             A(23) = 1
             WriteLPT(A, LPT, Delay, LptCE, LptData, LptCL)
-            Return Freq / 10
+            Return Freq
         Catch ex As Exception
             centrafuse.Plugins.CFTools.writeError(ex.Message, ex.StackTrace)
         End Try
-        Return Freq
+        Return -1
     End Function
 
     Public Sub UnMute() Implements centrafuse.Plugins.ICFRadio.UnMute
@@ -306,25 +304,31 @@ Public Class USBRadio
         procDE.EnableRaisingEvents = True
         procDE.StartInfo.CreateNoWindow = True
         procDE.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-        procDE.Start()
+        ' A local keeps the process, as the Exited handler may clear procDE before WaitForExit.
+        Dim usbTool As Process = procDE
+        usbTool.Start()
         ' This blocks until devcon exits, so the USB state has changed before the caller goes on,
         ' for example before TuneFreq on resume.
-        procDE.WaitForExit()
+        usbTool.WaitForExit()
     End Sub
 
     Private Sub PowerModeChanged(ByVal Sender As Object, ByVal e As PowerModeChangedEventArgs)
-        Select Case e.Mode
-            Case Microsoft.Win32.PowerModes.Resume
-                'Resume activity here.
-                OnOffUsb(True)
-                ' USB is enabled first, then the stored frequency is tuned again. On suspend the
-                ' steps run in reverse.
-                TuneFreq(CurFreq)
-            Case Microsoft.Win32.PowerModes.Suspend
-                'Suspend activity here.
-                RadioOff()
-                OnOffUsb(False)
-        End Select
+        Try
+            Select Case e.Mode
+                Case Microsoft.Win32.PowerModes.Resume
+                    'Resume activity here.
+                    OnOffUsb(True)
+                    ' USB is enabled first, then the stored frequency is tuned again. On suspend the
+                    ' steps run in reverse.
+                    TuneFreq(CurFreq)
+                Case Microsoft.Win32.PowerModes.Suspend
+                    'Suspend activity here.
+                    RadioOff()
+                    OnOffUsb(False)
+            End Select
+        Catch ex As Exception
+            centrafuse.Plugins.CFTools.writeError(ex.Message, ex.StackTrace)
+        End Try
     End Sub
 
 #End Region

@@ -38,7 +38,7 @@ Public Class RadioTests
     <Fact>
     Public Sub TuneSendsTheTuneFrame()
         Start()
-        Assert.Equal(1015, Radio.TuneFreq(10150))
+        Assert.Equal(10150, Radio.TuneFreq(10150))
         Assert.Equal({TuneFrame(101500)}, Records())
     End Sub
 
@@ -85,6 +85,14 @@ Public Class RadioTests
         Clear()
         handler.Invoke(Radio, {Nothing, New PowerModeChangedEventArgs(PowerModes.Resume)})
         Assert.Equal({Devcon("enable"), TuneFrame(101500)}, Records())
+        ' Where devcon can't be started, the handler shows the error and returns.
+        Dim devconPath As String = Path.Combine(Folder, "devcon.exe")
+        File.Move(devconPath, devconPath & ".off")
+        Try
+            Assert.NotEqual("", ShownErrors(Sub() handler.Invoke(Radio, {Nothing, New PowerModeChangedEventArgs(PowerModes.Suspend)})))
+        Finally
+            File.Move(devconPath & ".off", devconPath)
+        End Try
     End Sub
 
     <Theory>
