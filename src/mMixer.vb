@@ -275,8 +275,8 @@ Module mMixer
         End Get
 
         Set(ByVal Value As Boolean)
-            ' CInt(True) is -1, so Abs turns True into 1; False stays 0.
-            SetControlValue(hMixerHandle, uMixerControls(Control), System.Math.Abs(CInt(Value)))
+            ' CInt(True) is -1, so True gives 100 percent, the control's maximum; False stays 0.
+            SetControlValue(hMixerHandle, uMixerControls(Control), System.Math.Abs(CInt(Value)) * 100)
         End Set
     End Property
 
@@ -307,7 +307,6 @@ Module mMixer
         Dim rc As Integer
         Dim mxlc As MIXERLINECONTROLS
         Dim mxl As MIXERLINE
-        Dim pmem As Integer
         Dim mxcd As MIXERCONTROLDETAILS
         Dim cb As Integer
         Dim sz As Integer
@@ -354,7 +353,7 @@ Module mMixer
             End If
         End If
 
-        GlobalFree(pmem)
+        Marshal.FreeCoTaskMem(mxlc.pamxctrl)
 
     End Function
 
@@ -373,15 +372,16 @@ Module mMixer
         mxcd.cbStruct = Marshal.SizeOf(mxcd)
         mxcd.cbDetails = Marshal.SizeOf(vol)
         ' One channel means one value for all channels. The next line scales the percentage by
-        ' slot 0's lMaximum whatever control is set: 50 of 65535 gives 32767.5, rounded to 32768.
+        ' the control's lMaximum: 50 of 65535 gives 32767.5, rounded to 32768.
         mxcd.cChannels = 1
 
         ' set the volume
-        vol.dwValue = volume / 100 * uMixerControls(0).lMaximum
+        vol.dwValue = volume / 100 * mxc.lMaximum
         mxcd.paDetails = Marshal.AllocCoTaskMem(Marshal.SizeOf(GetType(MIXERCONTROLDETAILS_UNSIGNED)))
         ' The API reads the value from the unmanaged memory paDetails points to.
         Marshal.StructureToPtr(vol, mxcd.paDetails, False)
         rc = mixerSetControlDetails(hmixer, mxcd, MIXER_SETCONTROLDETAILSF_VALUE)
+        Marshal.FreeCoTaskMem(mxcd.paDetails)
         If MMSYSERR_NOERROR = rc Then
             SetControlValue = True
         Else
@@ -391,7 +391,8 @@ Module mMixer
     End Function
 
     ''' <summary>
-    ''' Returns the control's current value as a percentage, or 0 when no mixer is open.
+    ''' Returns the control's current value as a percentage, or 0 when no mixer is open or the slot
+    ''' holds no control.
     ''' </summary>
     Private Function GetControlValue(ByVal hMixer As Integer, ByRef mxc As MIXERCONTROL) As Integer
         Dim mxcd As MIXERCONTROLDETAILS
@@ -400,7 +401,7 @@ Module mMixer
         Dim nvol As Integer
         Dim pmem As Integer
 
-        If hMixerHandle = 0 Then Exit Function
+        If hMixerHandle = 0 Or mxc.lMaximum = mxc.lMinimum Then Exit Function
 
         ' cMultipleItems is zero for controls without multiple items, giving item 0.
         mxcd.item = mxc.cMultipleItems
