@@ -1,6 +1,6 @@
 /* Stand-in for winmm.dll's mixer: one mixer device with the speakers destination and seven source
-   lines, each with a volume control and a mute control of its own ID and range. It keeps the values
-   set, and records opens, closes and each value set as "mixerSetControlDetails control value". */
+   lines, each with a volume control and a mute control of its own ID and range. It records opens,
+   closes and each value set as "mixerSetControlDetails control value". */
 #include <string.h>
 #include "record.h"
 
@@ -28,7 +28,6 @@ typedef struct {
    control 2i+2, ranging 0 to 1. */
 static const int componentTypes[] = { 4, 0x1002, 0x1003, 0x1004, 0x1005, 0x1008, 0x1006, 0x1000 };
 #define LINES 8
-static int values[2 * LINES + 1];
 static int opened;
 
 int mixerGetNumDevs(void)
@@ -99,7 +98,6 @@ int mixerSetControlDetails(int handle, MIXERCONTROLDETAILS *details, int flags)
         return MMSYSERR_INVALFLAG;
     if (id < 1 || id > 2 * LINES)
         return MIXERR_INVALCONTROL;
-    values[id] = *details->paDetails;
-    record("mixerSetControlDetails %d %d", id, values[id]);
+    record("mixerSetControlDetails %d %d", id, *details->paDetails);
     return 0;
 }
