@@ -115,23 +115,22 @@ Public Class USBRadio
         Try
 
             Dim A(23) As Short
-            Dim M As Integer
-            Dim TMP As Integer, TMPStr As String
-            Dim TMPCounter As Short
+            Dim Divider As Integer
+            Dim DividerBits As String
+            Dim BitIndex As Short
 
             CurFreq = currentFreq
-            TMP = currentFreq * 10
             ' "/" divides as Double and the result is rounded into an Integer, half to even. With
             ' Adjust 10700, StepNet 50 and currentFreq 10150: (10700 + 101500) / 50 = 2244. A zero
             ' StepNet makes this conversion throw, so nothing is written.
-            M = (Adjust + (TMP)) / StepNet
-            TMPStr = Bin(M, 14)
+            Divider = (Adjust + currentFreq * 10) / StepNet
+            DividerBits = Bin(Divider, 14)
 
-            For TMPCounter = 0 To 14 - 1 Step 1
+            For BitIndex = 0 To 14 - 1 Step 1
                 ' The string is read back to front, so A(0) takes its last character and A(13) its
                 ' first. If the string is shorter than 14 characters, Mid gives an empty string
                 ' and CInt throws, so no frame is sent.
-                A(TMPCounter) = CInt(Mid(TMPStr, 14 - TMPCounter, 1))
+                A(BitIndex) = CInt(Mid(DividerBits, 14 - BitIndex, 1))
             Next
             A(14) = 0
             A(15) = 0
@@ -190,17 +189,16 @@ Public Class USBRadio
     Public Sub RadioOff()
         Try
             Dim A(23) As Short
-            Dim M As Integer
-            Dim TMP As Integer, TMPStr As String
-            Dim TMPCounter As Short
+            Dim Divider As Integer
+            Dim DividerBits As String
+            Dim BitIndex As Short
 
             ' A fixed 87000 is used in place of a caller frequency, so the off frame does not
             ' depend on CurFreq.
-            TMP = 87.0 * 1000 'FreRadio
-            M = (Adjust + (TMP)) / StepNet
-            TMPStr = Bin(M, 14)
-            For TMPCounter = 0 To 14 - 1 Step 1
-                A(TMPCounter) = CInt(Mid(TMPStr, 14 - TMPCounter, 1))
+            Divider = (Adjust + 87.0 * 1000) / StepNet
+            DividerBits = Bin(Divider, 14)
+            For BitIndex = 0 To 14 - 1 Step 1
+                A(BitIndex) = CInt(Mid(DividerBits, 14 - BitIndex, 1))
             Next
             A(14) = 0
             A(15) = 0
@@ -249,16 +247,15 @@ Public Class USBRadio
     Public Function TuneFreq(ByVal Freq As Integer) As Integer Implements centrafuse.Plugins.ICFRadio.TuneFreq
         Try
             Dim A(23) As Short
-            Dim M As Integer
-            Dim TMP As Integer, TMPStr As String
-            Dim TMPCounter As Short
+            Dim Divider As Integer
+            Dim DividerBits As String
+            Dim BitIndex As Short
 
             CurFreq = Freq
-            TMP = Freq * 10
-            M = (Adjust + (TMP)) / StepNet
-            TMPStr = Bin(M, 14)
-            For TMPCounter = 0 To 14 - 1 Step 1
-                A(TMPCounter) = CInt(Mid(TMPStr, 14 - TMPCounter, 1))
+            Divider = (Adjust + Freq * 10) / StepNet
+            DividerBits = Bin(Divider, 14)
+            For BitIndex = 0 To 14 - 1 Step 1
+                A(BitIndex) = CInt(Mid(DividerBits, 14 - BitIndex, 1))
             Next
             A(14) = 0
             A(15) = 0
