@@ -15,7 +15,7 @@ Module mMixer
         <FieldOffset(4)> _
             Dim vDriverVersion As Integer
 
-        <FieldOffset(8), MarshalAs(UnmanagedType.ByValTStr, SizeConst:=32)> _
+        <FieldOffset(8), MarshalAs(UnmanagedType.ByValTStr, SizeConst:=MAXPNAMELEN)> _
             Dim szPname As String
 
         <FieldOffset(40)> _
@@ -172,6 +172,7 @@ Module mMixer
     Private Const MAXPNAMELEN As Integer = 32
     Private Const MIXER_LONG_NAME_CHARS As Integer = 64
     Private Const MIXER_SHORT_NAME_CHARS As Integer = 16
+    Private Const GMEM_ZEROINIT As Integer = &H40&
 
     Private Declare Function mixerGetNumDevs Lib "winmm.dll" Alias "mixerGetNumDevs" () As Integer
     Private Declare Function mixerGetDevCaps Lib "winmm.dll" Alias "mixerGetDevCapsA" (ByVal uMxId As Integer, ByRef pmxcaps As MIXERCAPS, ByVal cbmxcaps As Integer) As Integer
@@ -199,8 +200,6 @@ Module mMixer
 
         ' An out-of-range number or a failed open returns the default False.
         If MixerNumber < 0 Or MixerNumber > mixerGetNumDevs - 1 Then Exit Function
-
-        MixerNumber = MixerNumber
 
         If mixerOpen(hMixerHandle, MixerNumber, 0, 0, 0) <> MMSYSERR_NOERROR Then Exit Function
 
@@ -307,13 +306,10 @@ Module mMixer
         Dim rc As Integer
         Dim mxlc As MIXERLINECONTROLS
         Dim mxl As MIXERLINE
-        Dim mxcd As MIXERCONTROLDETAILS
         Dim cb As Integer
-        Dim sz As Integer
 
         mxlc = New MIXERLINECONTROLS()
         mxl = New MIXERLINE()
-        mxcd = New MIXERCONTROLDETAILS()
 
         ' getting the component first
         mxl.cbStruct = Marshal.SizeOf(mxl)
@@ -325,7 +321,6 @@ Module mMixer
             ' prepare receive data structure
             cb = 152
             ' cb matches the 152-byte MIXERCONTROL layout above.
-            sz = Marshal.SizeOf(GetType(MIXERCONTROL))
 
             'allocate some memory to fit the struct and get its pointer
             mxlc.pamxctrl = Marshal.AllocCoTaskMem(cb)
@@ -411,7 +406,7 @@ Module mMixer
         mxcd.cbDetails = 4
 
         ' As GlobalAlloc flags, 64 is GMEM_ZEROINIT, so the buffer starts zeroed.
-        pmem = GlobalAlloc(MIXER_LONG_NAME_CHARS, 4)
+        pmem = GlobalAlloc(GMEM_ZEROINIT, 4)
         mxcd.paDetails = GlobalLock(pmem)
         mxcd.cChannels = 1
 
